@@ -19,8 +19,8 @@ Public Class Form1
         System.Net.ServicePointManager.DefaultConnectionLimit = 100 'set connection limit for downloads
         InitializeComponent()
         With Me
-            .AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
             .AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
+            .AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         End With
 
         Me.Text = Me.Text & " - v" & System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).FileVersion
