@@ -5,40 +5,60 @@ Imports WeldaLor.My
 Public Module Harness
 
     Public ReadOnly Property Here As String = AppDomain.CurrentDomain.BaseDirectory
-    Private Answers As New Queue(Of String)
+    Private Steps As New List(Of Func(Of Form, Boolean))
     Public Seen As New List(Of String)
     Private WithEvents Clicker As New Timer With {.Interval = 50}
 
     ' Closes both forms without their closing handlers and removes what the program wrote.
-    Public Sub Reset()
+    Public Sub Reset(Optional keepFiles As Boolean = False)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             f.Dispose()
         Next
         MyProject.Forms.Form1 = Nothing
         MyProject.Forms.MasterData = Nothing
-        File.Delete(Here & "MasterData.xml")
-        File.Delete(Here & WeldaLor.My.Settings.LogFileName)
-        Answers.Clear()
+        If Not keepFiles Then
+            File.Delete(Here & "MasterData.xml")
+            File.Delete(Here & WeldaLor.My.Settings.LogFileName)
+        End If
+        Steps.Clear()
         Seen.Clear()
     End Sub
 
     ' Queues the buttons to press, in order, on the next modal windows (message boxes, dialogs).
     Public Sub Answer(ParamArray buttons As String())
         For Each b In buttons
-            Answers.Enqueue(b)
+            Steps.Add(Function(f) Press(f, b))
         Next
         Clicker.Start()
     End Sub
 
-    Private Sub Clicker_Tick(sender As Object, e As EventArgs) Handles Clicker.Tick
-        Dim main = {"Form1", "MasterData"}
-        Dim modal = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) Not main.Contains(f.Name) AndAlso f.Visible)
-        If modal Is Nothing OrElse Answers.Count = 0 Then Return
-        Dim button = Buttons(modal).FirstOrDefault(Function(b) b.Text.Replace("&", "") = Answers.Peek())
-        If button Is Nothing Then Return
-        Answers.Dequeue()
-        Seen.Add(modal.Text & ": " & MessageOf(modal))
+    ' Queues an action for the next modal window that bears this name.
+    Public Sub WhenShown(name As String, action As Action(Of Form))
+        Steps.Add(Function(f)
+                          If f.Name <> name Then Return False
+                          action(f)
+                          Return True
+                      End Function)
+        Clicker.Start()
+    End Sub
+
+    Private Function Press(f As Form, text As String) As Boolean
+        Dim button = Buttons(f).FirstOrDefault(Function(b) b.Text.Replace("&", "") = text)
+        If button Is Nothing Then Return False
+        Seen.Add(f.Text & ": " & MessageOf(f))
         button.PerformClick()
+        Return True
+    End Function
+
+    Private Sub Clicker_Tick(sender As Object, e As EventArgs) Handles Clicker.Tick
+        Dim modal = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
+        If modal Is Nothing OrElse Steps.Count = 0 Then Return
+        Dim [step] = Steps(0)
+        Steps.RemoveAt(0)
+        ' Run outside the tick: a modal window opened by the step would stop this timer.
+        modal.BeginInvoke(Sub()
+                              If Not [step](modal) Then Steps.Insert(0, [step])
+                          End Sub)
     End Sub
 
     Private Function Buttons(c As Control) As IEnumerable(Of Button)
@@ -49,6 +69,28 @@ Public Module Harness
         Dim field = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Return If(field Is Nothing, "", CStr(field.GetValue(f)))
     End Function
+
+    ' Valid master data as the lab types it: the control number of SAP 78 and System ID 85 is 65.
+    Public Sub FillMasterData(dialog As WeldaLor.MasterData, Optional country As String = "Germany - DE")
+        dialog.InputGeneralSystemLicenseNumber.Text = "85"
+        dialog.InputGeneralSAPCustomerNumber.Text = "78"
+        dialog.InputGeneralControllNumber.Text = "65"
+        dialog.InputGeneralUserCompany.Text = "Lab One"
+        dialog.InputGeneralUserStreet.Text = "Main Street"
+        dialog.InputGeneralUserZipcode.Text = "8000"
+        dialog.InputGeneralUserCity.Text = "Zurich"
+        dialog.InputGeneralUserCountryCode.Text = country
+        dialog.InputDeliveryTransfer.Checked = True
+    End Sub
+
+    ' Saves valid master data through "Master Data..." and the dialog's Save, as a user does.
+    Public Sub SaveMasterData(Optional country As String = "Germany - DE")
+        WhenShown("MasterData", Sub(f)
+                                    FillMasterData(f, country)
+                                    CType(f, WeldaLor.MasterData).ButtonSave.PerformClick()
+                                End Sub)
+        MyProject.Forms.Form1.ButtonMasterData.PerformClick()
+    End Sub
 
     ' The newest order overview that the program wrote.
     Public Function Overview() As String
