@@ -16,6 +16,7 @@ Public Module Harness
         Next
         MyProject.Forms.Form1 = Nothing
         MyProject.Forms.MasterData = Nothing
+        CommandLine()
         If Not keepFiles Then
             File.Delete(Here & "MasterData.xml")
             File.Delete(Here & WeldaLor.My.Settings.LogFileName)
@@ -68,6 +69,54 @@ Public Module Harness
     Private Function MessageOf(f As Form) As String
         Dim field = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Return If(field Is Nothing, "", CStr(field.GetValue(f)))
+    End Function
+
+    ' The program's command line, as My.Application.Run hands it on.
+    Public Sub CommandLine(ParamArray args As String())
+        GetType(ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            SetValue(MyProject.Application, New ObjectModel.ReadOnlyCollection(Of String)(args))
+    End Sub
+
+    ' An order folder with a .dentalProject, the given .constructionInfo and these .stl files.
+    Public Function MakeOrder(constructionInfo As String, ParamArray stlFiles As String()) As String
+        Dim folder = Path.Combine(Path.GetTempPath(), "orders-" & Guid.NewGuid().ToString("N"), "order")
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "order.dentalProject"), "<DentalProject />")
+        File.WriteAllText(Path.Combine(folder, "order.constructionInfo"), "<ConstructionInfo>" & constructionInfo & "</ConstructionInfo>")
+        For Each stl In stlFiles
+            File.WriteAllText(Path.Combine(folder, stl), "solid " & stl)
+        Next
+        Return folder
+    End Function
+
+    ' A crown on tooth 11 whose implant library fits its material.
+    Public Const ValidOrder = "<ConstructionFileList><ConstructionFile><Filename>crowncad.stl</Filename><Material>TAN (Abutment)</Material>" &
+        "<ToothNumbers><int>11</int></ToothNumbers></ConstructionFile></ConstructionFileList><Teeth><Tooth><Number>11</Number>" &
+        "<ImplantType>None</ImplantType><ReconstructionType>Abutment</ReconstructionType><ImplantLibraryEntryDescriptor>Kit STMNTi-SC</ImplantLibraryEntryDescriptor>" &
+        "<FilenameImplantGeometry>STMNTi-SC-geometry</FilenameImplantGeometry></Tooth></Teeth>"
+
+    ' Chooses the order folder in "Select Order...": the dialog opens at the remembered folder.
+    Public Sub SelectOrder(folder As String, ParamArray answers As String())
+        MyProject.Forms.MasterData.SetOrderDirectoryParent(folder)
+        Answer({"OK"}.Concat(answers).ToArray())
+        MyProject.Forms.Form1.ButtonFolder.PerformClick()
+    End Sub
+
+    ' Runs the stand-in server of stubs/ on the settings' port, serving this folder.
+    Public Function StartServer(root As String, output As List(Of String)) As Process
+        Dim server = Process.Start(New ProcessStartInfo("mono", """" & Here & "Server.exe"" --root """ & root & """") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True})
+        AddHandler server.OutputDataReceived, Sub(s, e)
+                                                  SyncLock output
+                                                      If e.Data IsNot Nothing Then output.Add(e.Data)
+                                                  End SyncLock
+                                              End Sub
+        server.BeginOutputReadLine()
+        Dim waited = Stopwatch.StartNew()
+        Do Until output.Count > 0 OrElse waited.ElapsedMilliseconds > 10000
+            Threading.Thread.Sleep(50)
+        Loop
+        Return server
     End Function
 
     ' Valid master data as the lab types it: the control number of SAP 78 and System ID 85 is 65.
