@@ -60,20 +60,20 @@ Module Server
         Dim fields As New Dictionary(Of String, Byte())
         Dim data = body.ToArray()
         Dim text = Encoding.GetEncoding(28591).GetString(data)
-        Dim start = text.IndexOf(boundary)
+        Dim start = text.IndexOf(boundary, StringComparison.Ordinal)
         Do While start >= 0
             Dim partStart = start + boundary.Length
-            Dim nextStart = text.IndexOf(boundary, partStart)
+            Dim nextStart = text.IndexOf(boundary, partStart, StringComparison.Ordinal)
             If nextStart < 0 Then Exit Do
             Dim part = text.Substring(partStart, nextStart - partStart)
             ' A blank line ends the part's headers; lines may end in CR LF or in LF alone.
-            Dim crlf = part.IndexOf(vbCrLf & vbCrLf)
-            Dim lf = part.IndexOf(vbLf & vbLf)
+            Dim crlf = part.IndexOf(vbCrLf & vbCrLf, StringComparison.Ordinal)
+            Dim lf = part.IndexOf(vbLf & vbLf, StringComparison.Ordinal)
             Dim headerEnd = If(lf >= 0 AndAlso (crlf < 0 OrElse lf < crlf), lf, crlf)
             Dim headerLength = If(headerEnd = lf, 2, 4)
             Dim name = Between(part.Substring(0, headerEnd), "name=""", """")
             Dim value = part.Substring(headerEnd + headerLength)
-            value = value.Substring(0, value.Length - If(value.EndsWith(vbCrLf), 2, If(value.EndsWith(vbLf), 1, 0)))
+            value = value.Substring(0, value.Length - If(value.EndsWith(vbCrLf, StringComparison.Ordinal), 2, If(value.EndsWith(vbLf, StringComparison.Ordinal), 1, 0)))
             fields(name) = Encoding.GetEncoding(28591).GetBytes(value)
             start = nextStart
         Loop
@@ -90,8 +90,8 @@ Module Server
     End Function
 
     Private Function Between(text As String, before As String, after As String) As String
-        Dim start = text.IndexOf(before) + before.Length
-        Return text.Substring(start, text.IndexOf(after, start) - start)
+        Dim start = text.IndexOf(before, StringComparison.Ordinal) + before.Length
+        Return text.Substring(start, text.IndexOf(after, start, StringComparison.Ordinal) - start)
     End Function
 
     Private Function HashOf(bytes As Byte()) As String
