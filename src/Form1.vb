@@ -383,11 +383,12 @@ Public Class Form1
                 Dim DeleteObjects As New ArrayList
 
                 'check if files in folder are 100% valid stl-files in order to use exocad autoproduce functionality and avoid errors
-                For Each f As String In Directory.GetFiles(FolderToZip, "*.stl")
+                For Each f As String In Directory.GetFiles(FolderToZip).Where(Function(n) n.EndsWith(".stl", StringComparison.OrdinalIgnoreCase))
                     'Exceptions: 1. Licence_modelbase.stl 2. Licence_#ID_modelbase.stl
                     If Not (Path.GetFileName(f).Contains("modelbase")) Then
                         ConstructionFileListNames.Add(Path.GetFileName(f))
                     End If
+                Next
 
                     'Extra check ends with *.STL
                     For Each Filename In ConstructionFileListNames
@@ -411,7 +412,6 @@ Public Class Form1
                             End If
                         End If
                     Next
-                Next
 
                 For Each itemToDelete In DeleteObjects
                     'Delete DOUBLE items which have "stl" and "STL"

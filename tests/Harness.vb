@@ -5,6 +5,7 @@ Imports WeldaLor.My
 Public Module Harness
 
     Public ReadOnly Property Here As String = AppDomain.CurrentDomain.BaseDirectory
+    Private Pending As Boolean
     Private Steps As New List(Of Func(Of Form, Boolean))
     Public Seen As New List(Of String)
     Private WithEvents Clicker As New Timer With {.Interval = 50}
@@ -17,11 +18,13 @@ Public Module Harness
         MyProject.Forms.Form1 = Nothing
         MyProject.Forms.MasterData = Nothing
         CommandLine()
+        Clicker.Start()
         If Not keepFiles Then
             File.Delete(Here & "MasterData.xml")
             File.Delete(Here & WeldaLor.My.Settings.LogFileName)
         End If
         Steps.Clear()
+        Pending = False
         Seen.Clear()
     End Sub
 
@@ -53,12 +56,15 @@ Public Module Harness
 
     Private Sub Clicker_Tick(sender As Object, e As EventArgs) Handles Clicker.Tick
         Dim modal = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
-        If modal Is Nothing OrElse Steps.Count = 0 Then Return
-        Dim [step] = Steps(0)
-        Steps.RemoveAt(0)
-        ' Run outside the tick: a modal window opened by the step would stop this timer.
+        If modal Is Nothing OrElse Pending Then Return
+        Pending = True
+        Dim [step] = Steps.FirstOrDefault()
+        Steps.Remove([step])
+        ' Run outside the tick: a modal window opened by the step would stop this timer. A window
+        ' that no step expects is noted and answered with its last button, so that no test hangs.
         modal.BeginInvoke(Sub()
-                              If Not [step](modal) Then Steps.Insert(0, [step])
+                              Pending = False
+                              If [step] Is Nothing OrElse Not [step](modal) Then Press(modal, Buttons(modal).Last().Text.Replace("&", ""))
                           End Sub)
     End Sub
 
