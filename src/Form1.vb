@@ -1117,11 +1117,20 @@ Public Class Form1
 
     ' Links
     Private Sub LinkLabelCustomerService_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabelCustomerService.LinkClicked
-        System.Diagnostics.Process.Start("https://www.vendor.example/connectivity.html")
+        OpenInBrowser("https://www.vendor.example/connectivity.html")
     End Sub
 
     Private Sub LinkLabelTerms_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabelTerms.LinkClicked
-        System.Diagnostics.Process.Start("https://www.vendor.example/en/dental-professionals/legal-notice.html")
+        OpenInBrowser("https://www.vendor.example/en/dental-professionals/legal-notice.html")
+    End Sub
+
+    ' Hands an address to the system's browser; under Mono a shell start of an address does not reach xdg-open
+    Public Shared Sub OpenInBrowser(ByVal URL As String)
+        If (Environment.OSVersion.Platform = PlatformID.Unix) Then
+            System.Diagnostics.Process.Start("xdg-open", URL)
+        Else
+            System.Diagnostics.Process.Start(URL)
+        End If
     End Sub
     ' End of Links
 

@@ -468,7 +468,7 @@ Public Class MasterData
 
     Private Sub LabelHeader3_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LabelHeader3.LinkClicked
 
-        Process.Start("https://www.dental-service.example/contact-us.html")
+        Form1.OpenInBrowser("https://www.dental-service.example/contact-us.html")
 
     End Sub
 
