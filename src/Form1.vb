@@ -716,7 +716,7 @@ Public Class Form1
             Dim request As System.Net.HttpWebRequest = DirectCast(System.Net.WebRequest.Create(ServerUrl), System.Net.HttpWebRequest)
 
             request.Timeout = DefaultTimeout * 60 * 1000
-            request.SendChunked = True
+            request.SendChunked = False
             request.ContentType = "multipart/form-data; boundary=" & boundary
             request.ContentLength = start_bytes.Length + (New FileInfo(File)).Length + end_bytes.Length
             request.AllowWriteStreamBuffering = True
