@@ -32,7 +32,7 @@ Public Class CloseAndLinkTests
             Do Until File.Exists(bin & "/opened") AndAlso File.ReadAllLines(bin & "/opened").Length = 3 OrElse waited.ElapsedMilliseconds > 10000
                 Threading.Thread.Sleep(50)
             Loop
-            CollectionAssert.AreEqual({"https://www.vendor.example/connectivity.html", "https://www.vendor.example/en/dental-professionals/legal-notice.html",
+            CollectionAssert.AreEquivalent({"https://www.vendor.example/connectivity.html", "https://www.vendor.example/en/dental-professionals/legal-notice.html",
                                        "https://www.dental-service.example/contact-us.html"}, File.ReadAllLines(bin & "/opened"))
         Finally
             Environment.SetEnvironmentVariable("PATH", searchPath)

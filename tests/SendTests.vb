@@ -22,6 +22,18 @@ Public Class SendTests
         Server.Kill()
     End Sub
 
+    ' The server prints its line as it answers: wait a little for it to arrive.
+    Private Function ServerLogged(start As String) As Boolean
+        Dim waited = Stopwatch.StartNew()
+        Do Until waited.ElapsedMilliseconds > 5000
+            SyncLock ServerOutput
+                If ServerOutput.Any(Function(line) line.StartsWith(start)) Then Return True
+            End SyncLock
+            Threading.Thread.Sleep(50)
+        Loop
+        Return False
+    End Function
+
     Private Function Send(country As String, Optional answers As String() = Nothing) As String
         Harness.SaveMasterData(country)
         Dim order = Harness.MakeOrder(Harness.ValidOrder, "crowncad.stl")
@@ -47,7 +59,7 @@ Public Class SendTests
                                            zip.Cast(Of ZipEntry).Select(Function(entry) entry.Name))
             Assert.IsTrue(zip.Cast(Of ZipEntry).All(Function(entry) entry.IsCrypted))
         End Using
-        Assert.IsTrue(ServerOutput.Any(Function(line) line.StartsWith("POST /upload/ 200")))
+        Assert.IsTrue(ServerLogged("POST /upload/ 200"))
         Assert.IsTrue(File.Exists(Path.Combine(order, Settings.AlreadySentFlag)))
         Dim main = MyProject.Forms.Form1
         Assert.IsFalse(main.ButtonSend.Enabled)
@@ -87,7 +99,7 @@ Public Class SendTests
     <Test>
     Public Sub DeliveryToChinaUploadsToTheChinaServers()
         Send("China - CN")
-        Assert.IsTrue(ServerOutput.Any(Function(line) line.StartsWith("POST /upload-china/ 200")))
+        Assert.IsTrue(ServerLogged("POST /upload-china/ 200"))
     End Sub
 
 End Class
