@@ -263,9 +263,9 @@ Public Class MasterData
 
         Dim ControllNumber = ""
 
-        ' If either value is not numeric, the result is empty, and a non-empty control number then
-        ' never matches.
-        If Not Long.TryParse(SystemID, 0) Or Not Long.TryParse(SAPCustomerNr, 0) Then
+        ' If either value is not numeric or holds more than digits (a sign or spaces), the result is
+        ' empty, and a non-empty control number then never matches.
+        If Not Long.TryParse(SystemID, 0) Or Not Long.TryParse(SAPCustomerNr, 0) Or SystemID Like "*[!0-9]*" Or SAPCustomerNr Like "*[!0-9]*" Then
             Return ""
         End If
 

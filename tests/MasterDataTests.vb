@@ -35,6 +35,7 @@ Public Class MasterDataTests
         Assert.AreEqual("588", dialog.CalculateSAPControlCode("12", "345"))
         Assert.AreEqual("588", dialog.CalculateSAPControlCode("345", "12"))
         Assert.AreEqual("", dialog.CalculateSAPControlCode("8a", "78"))
+        Assert.AreEqual("", dialog.CalculateSAPControlCode(" 85", "+78"))
     End Sub
 
     <Test>
