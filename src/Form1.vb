@@ -230,9 +230,9 @@ Public Class Form1
 
     ' Check for updater and program updates
     Private Sub CheckForUpdates()
-        Dim UpdaterVersionNew As String = "0"
+        Dim UpdaterVersionNew As String = "0.0"
         Dim UpdaterMD5New As String = ""
-        Dim ProgramVersionNew As String = "0"
+        Dim ProgramVersionNew As String = "0.0"
         Dim ProgramMD5New As String = ""
         Try
             Dim request As WebRequest = WebRequest.Create(My.Settings.VersionFile)
@@ -242,6 +242,8 @@ Public Class Form1
             Dim reader As New StreamReader(data, enc)
             Dim VersionFile As New XmlDocument
             VersionFile.Load(reader)
+            reader.Close()
+            response.Close()
             Dim root As XmlElement = VersionFile.DocumentElement
             Dim currentNode As XmlNode = root.FirstChild
             While Not currentNode Is Nothing
@@ -256,13 +258,13 @@ Public Class Form1
                 currentNode = currentNode.NextSibling
             End While
 
-            Dim UpdaterVersion As String = "0"
+            Dim UpdaterVersion As String = "0.0"
             If (File.Exists(WorkingPath & "Updater.exe")) Then
                 UpdaterVersion = FileVersionInfo.GetVersionInfo(WorkingPath & "Updater.exe").FileVersion
             End If
             Dim ProgramVersion As String = FileVersionInfo.GetVersionInfo(Application.ExecutablePath).FileVersion
 
-            If (UpdaterVersionNew > UpdaterVersion) Then
+            If (New Version(UpdaterVersionNew) > New Version(UpdaterVersion)) Then
                 ' Download latest updater
                 Dim AppDataPath As String = Path.GetTempPath() & "torvetec-" & Guid.NewGuid().ToString()
                 If Not System.IO.Directory.Exists(AppDataPath) Then
@@ -296,7 +298,7 @@ Public Class Form1
 
             End If
 
-            If (ProgramVersionNew > ProgramVersion) Then
+            If (New Version(ProgramVersionNew) > New Version(ProgramVersion)) Then
                 Dim reply = MsgBox("New version of WeldaLor is available!" & vbCr & vbCr & "Do you want to install the update?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Install update")
                 If (reply = MsgBoxResult.Yes) Then
                     Process.Start(WorkingPath & "Updater.exe", ProgramMD5New)
@@ -304,7 +306,7 @@ Public Class Form1
                 End If
             End If
 
-        Catch ex As System.Net.WebException
+        Catch ex As Exception
             Log("Could not check for updates. Error Message: " & ex.Message)
         End Try
     End Sub
