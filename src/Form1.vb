@@ -462,6 +462,7 @@ Public Class Form1
 
                     Dim number As String = tooth("Number").InnerText
                     ConstructionInfoLibrary = ""
+                    ConstructionInfoError = ""
                     Dim material As String = ""
                     If (tooth("FilenameImplantGeometry") IsNot Nothing) Then
                         ConstructionInfoLibrary = tooth("FilenameImplantGeometry").InnerText
@@ -553,6 +554,7 @@ Public Class Form1
             End If
 
         Catch ex As Exception
+            ErrorList.Add("Error while parsing constructionInfo!")
             MsgBox("Error while parsing constructionInfo!" & vbCr & vbCr & "Please try again and contact Torvetec customer service if problem continues.", vbCritical)
         End Try
 

@@ -52,15 +52,18 @@ Public Class SelectOrderTests
 
     <Test>
     Public Sub UpperCaseStlNamesAreOfferedForRenamingOnce()
-        Dim folder = Order({Part("Bridgecad.STL", "TAN (Abutment)", 11)}, {Tooth(11)}, "Bridgecad.STL", "scan.stl", "model.stl")
-        Harness.SelectOrder(folder, "Yes", "Yes")
+        Dim folder = Order({Part("Bridgecad.STL", "TAN (Abutment)", 11), Part("Lowercad.STL", "TAN (Abutment)", 36)}, {Tooth(11), Tooth(36)},
+                           "Bridgecad.STL", "Lowercad.STL", "scan.stl", "model.stl")
+        Harness.SelectOrder(folder, "Yes", "Yes", "Yes", "Yes")
 
-        Assert.AreEqual(3, Harness.Seen.Count, String.Join(vbLf, Harness.Seen))
-        StringAssert.Contains("filenames will be manipulated", Harness.Seen(1))
-        StringAssert.Contains("metadata will be manipulated", Harness.Seen(2))
-        Assert.IsTrue(File.Exists(Path.Combine(folder, "Bridgecad.stl")))
-        Assert.IsFalse(File.Exists(Path.Combine(folder, "Bridgecad.STL")))
-        StringAssert.Contains("<Filename>Bridgecad.stl</Filename>", File.ReadAllText(Path.Combine(folder, "order.constructionInfo")))
+        Assert.AreEqual(5, Harness.Seen.Count, String.Join(vbLf, Harness.Seen))
+        StringAssert.Contains("filenames will be manipulated", Harness.Seen(2))
+        StringAssert.Contains("metadata will be manipulated", Harness.Seen(4))
+        For Each name In {"Bridgecad", "Lowercad"}
+            Assert.IsTrue(File.Exists(Path.Combine(folder, name & ".stl")))
+            Assert.IsFalse(File.Exists(Path.Combine(folder, name & ".STL")))
+            StringAssert.Contains("<Filename>" & name & ".stl</Filename>", File.ReadAllText(Path.Combine(folder, "order.constructionInfo")))
+        Next
         Assert.AreEqual("", Errors())
     End Sub
 
@@ -102,6 +105,17 @@ Public Class SelectOrderTests
         StringAssert.Contains("Tooth 14: Abutment and crown for a single tooth cannot be sent in the same order", found)
         StringAssert.Contains("enable the optimized free-forming and 3D Printing setting", found)
         Assert.AreEqual(4, found.Split({vbLf}, StringSplitOptions.None).Length, found)
+        Assert.IsFalse(MyProject.Forms.Form1.CheckBoxTerms.Enabled)
+    End Sub
+
+    <Test>
+    Public Sub ConstructionInfoThatCannotBeReadIsAnError()
+        ' The construction file of tooth 11 names no material.
+        Harness.SelectOrder(Harness.MakeOrder("<ConstructionFileList><ConstructionFile><Filename>crown.stl</Filename><ToothNumbers><int>11</int>" &
+                                              "</ToothNumbers></ConstructionFile></ConstructionFileList><Teeth>" & Tooth(11) & "</Teeth>", "crown.stl"))
+
+        StringAssert.Contains("Error while parsing constructionInfo!", Harness.Seen(1))
+        StringAssert.Contains("Error while parsing constructionInfo!", Errors())
         Assert.IsFalse(MyProject.Forms.Form1.CheckBoxTerms.Enabled)
     End Sub
 
