@@ -744,6 +744,7 @@ Public Class Form1
                 BackgroundWorker1.ReportProgress(percent)
                 If (BackgroundWorker1.CancellationPending) Then
                     BackgroundWorker1.ReportProgress(-1, "Canceled")
+                    request.Abort()
                     Exit Sub
                 End If
             Next
@@ -755,9 +756,10 @@ Public Class Form1
             Dim response_stream As System.IO.Stream = response.GetResponseStream()
             Dim buf() As Byte = New Byte(80000) {}
             Dim anzahlgelesenerBytes As Integer = response_stream.Read(buf, 0, 80000)
+            response.Close()
             BackgroundWorker1.ReportProgress(ProgressBar1.Maximum)
 
-            System.IO.File.Create(FolderToZip & "\" & My.Settings.AlreadySentFlag)
+            System.IO.File.Create(FolderToZip & "\" & My.Settings.AlreadySentFlag).Close()
 
         Catch ex As Exception
             Log(ex.Message)
@@ -798,6 +800,7 @@ Public Class Form1
             request.Timeout = 5000
             Dim httpResp As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
             responseStatusCode = CInt(httpResp.StatusCode)
+            httpResp.Close()
             If (responseStatusCode = CInt(200)) Then
                 Log("URL " & URL & " valid")
                 Return True
@@ -840,8 +843,8 @@ Public Class Form1
             While Not CheckURL(UploadURL)
                 List.Remove(UploadURL)
                 If List.Count() = 0 Then
-                    Log("No server available. Fallback to http://upload.vendor.example/")
-                    UploadURL = "http://upload.vendor.example/"
+                    Log("No server available. Fallback to https://upload.vendor.example/")
+                    UploadURL = "https://upload.vendor.example/"
                     Exit While
                 End If
                 UploadURL = List(randamizer.Next(0, List.Count))
