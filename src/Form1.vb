@@ -242,7 +242,6 @@ Public Class Form1
             Dim reader As New StreamReader(data, enc)
             Dim VersionFile As New XmlDocument
             VersionFile.Load(reader)
-            reader.Close()
             response.Close()
             Dim root As XmlElement = VersionFile.DocumentElement
             Dim currentNode As XmlNode = root.FirstChild
