@@ -391,28 +391,28 @@ Public Class Form1
                     End If
                 Next
 
-                    'Extra check ends with *.STL
-                    For Each Filename In ConstructionFileListNames
-                        If (Filename.EndsWith("STL")) Then
-                            'Ask user if all lowercase changes should be done, also in constructioninfo
-                            Dim ConstructionInfoManipulateAnswer As MsgBoxResult = MsgBox("There is a mismatch in the uploaded .stl filenames and the info in the meta-data." &
-                        " The order cannot be uploaded in its current state." & _
-                         Environment.NewLine & Environment.NewLine & "Do you want to apply the suggested change for your order?" & _
-                          Environment.NewLine & "(CAUTION: Your order's filenames will be manipulated!)" & _
-                           Environment.NewLine & Environment.NewLine & _
-                        Filename & Environment.NewLine & "change to" & _
-                        Environment.NewLine & Filename.Replace(".STL", ".stl"), MsgBoxStyle.YesNo)
+                'Extra check ends with *.STL
+                For Each Filename In ConstructionFileListNames
+                    If (Filename.EndsWith("STL")) Then
+                        'Ask user if all lowercase changes should be done, also in constructioninfo
+                        Dim ConstructionInfoManipulateAnswer As MsgBoxResult = MsgBox("There is a mismatch in the uploaded .stl filenames and the info in the meta-data." &
+                    " The order cannot be uploaded in its current state." & _
+                     Environment.NewLine & Environment.NewLine & "Do you want to apply the suggested change for your order?" & _
+                      Environment.NewLine & "(CAUTION: Your order's filenames will be manipulated!)" & _
+                       Environment.NewLine & Environment.NewLine & _
+                    Filename & Environment.NewLine & "change to" & _
+                    Environment.NewLine & Filename.Replace(".STL", ".stl"), MsgBoxStyle.YesNo)
 
-                            If (ConstructionInfoManipulateAnswer = MsgBoxResult.Yes) Then
-                                Rename(FolderToZip & "\" & Filename, FolderToZip & "\" & Filename.Replace(".STL", ".stl"))
-                                ' Add log message
-                                Dim logMessageFilename = "File names in filesystem have been manipulated! " & Filename & " has been changed to " & Filename.Replace(".STL", ".stl")
-                                Log(logMessageFilename)
-                                'Add to deletelist
-                                DeleteObjects.Add(Filename)
-                            End If
+                        If (ConstructionInfoManipulateAnswer = MsgBoxResult.Yes) Then
+                            Rename(FolderToZip & "\" & Filename, FolderToZip & "\" & Filename.Replace(".STL", ".stl"))
+                            ' Add log message
+                            Dim logMessageFilename = "File names in filesystem have been manipulated! " & Filename & " has been changed to " & Filename.Replace(".STL", ".stl")
+                            Log(logMessageFilename)
+                            'Add to deletelist
+                            DeleteObjects.Add(Filename)
                         End If
-                    Next
+                    End If
+                Next
 
                 For Each itemToDelete In DeleteObjects
                     'Delete DOUBLE items which have "stl" and "STL"
