@@ -107,17 +107,17 @@ Public Class Form1
                 Dim stllist As String() = GetOrderFiles(FolderToZip, "cad.stl", SearchOption.AllDirectories)
                 If (stllist.Length > 0) Then
                     For li As Integer = 0 To stllist.Length - 1
-                        Dim ConstrutionFiles As XmlNodeList = ci.SelectNodes("//ConstructionFileList/ConstructionFile")
-                        Dim ConstrutionFile As String = ""
-                        For Each ConstructionFileElement In ConstrutionFiles
+                        Dim ConstructionFiles As XmlNodeList = ci.SelectNodes("//ConstructionFileList/ConstructionFile")
+                        Dim ObjectMaterial As String = ""
+                        For Each ConstructionFileElement In ConstructionFiles
                             If (ConstructionFileElement("Filename").InnerText = Path.GetFileName(stllist(li))) Then
-                                ConstrutionFile = " (" & ConstructionFileElement("Material").InnerText & ")"
+                                ObjectMaterial = " (" & ConstructionFileElement("Material").InnerText & ")"
                             End If
                         Next
                         If (li = 0) Then
-                            s.WriteLine("<tr><td style='width:100px;'>Objects in order:</td><td>" & Path.GetFileName(stllist(li)) & ConstrutionFile & "</td></tr>")
+                            s.WriteLine("<tr><td style='width:100px;'>Objects in order:</td><td>" & Path.GetFileName(stllist(li)) & ObjectMaterial & "</td></tr>")
                         Else
-                            s.WriteLine("<tr><td style='width:100px;'></td><td>" & Path.GetFileName(stllist(li)) & ConstrutionFile & "</td></tr>")
+                            s.WriteLine("<tr><td style='width:100px;'></td><td>" & Path.GetFileName(stllist(li)) & ObjectMaterial & "</td></tr>")
                         End If
                     Next
                 End If
@@ -131,28 +131,28 @@ Public Class Form1
 
                 If (File.Exists(ConstructionInfoPath)) Then
 
-                    Dim teeth1 = ci.SelectNodes("//Teeth/Tooth")
+                    Dim ToothNodes = ci.SelectNodes("//Teeth/Tooth")
                     For Each Tooth In Teeth
-                        For Each teeth2 In teeth1
+                        For Each ToothNode In ToothNodes
                             Dim ImplantType As String = ""
                             Dim ImplantLibraryEntryDescriptor As String = ""
                             Dim ToothOrderEntry As String = ""
-                            If Tooth = teeth2("Number").InnerText Then
+                            If Tooth = ToothNode("Number").InnerText Then
 
-                                If teeth2("ImplantType") IsNot Nothing Then
-                                    If Not ((teeth2("ImplantType").InnerText = "") Or (teeth2("ImplantType").InnerText = "None")) Then
-                                        ImplantType = teeth2("ImplantType").InnerText
-                                    ElseIf teeth2("ReconstructionType") IsNot Nothing Then
-                                        If Not (teeth2("ReconstructionType").InnerText = "") Then
-                                            ImplantType = teeth2("ReconstructionType").InnerText
+                                If ToothNode("ImplantType") IsNot Nothing Then
+                                    If Not ((ToothNode("ImplantType").InnerText = "") Or (ToothNode("ImplantType").InnerText = "None")) Then
+                                        ImplantType = ToothNode("ImplantType").InnerText
+                                    ElseIf ToothNode("ReconstructionType") IsNot Nothing Then
+                                        If Not (ToothNode("ReconstructionType").InnerText = "") Then
+                                            ImplantType = ToothNode("ReconstructionType").InnerText
                                         End If
                                     Else
                                         ImplantType = ""
                                     End If
                                 End If
 
-                                If teeth2("ImplantLibraryEntryDescriptor") IsNot Nothing Then
-                                    ImplantLibraryEntryDescriptor = teeth2("ImplantLibraryEntryDescriptor").InnerText
+                                If ToothNode("ImplantLibraryEntryDescriptor") IsNot Nothing Then
+                                    ImplantLibraryEntryDescriptor = ToothNode("ImplantLibraryEntryDescriptor").InnerText
                                 End If
 
                                 If (ImplantType <> "" Or ImplantLibraryEntryDescriptor <> "") Then
@@ -265,25 +265,25 @@ Public Class Form1
 
             If (New Version(UpdaterVersionNew) > New Version(UpdaterVersion)) Then
                 ' Download latest updater
-                Dim AppDataPath As String = Path.GetTempPath() & "torvetec-" & Guid.NewGuid().ToString()
-                If Not System.IO.Directory.Exists(AppDataPath) Then
-                    System.IO.Directory.CreateDirectory(AppDataPath)
+                Dim UpdaterTempFolder As String = Path.GetTempPath() & "torvetec-" & Guid.NewGuid().ToString()
+                If Not System.IO.Directory.Exists(UpdaterTempFolder) Then
+                    System.IO.Directory.CreateDirectory(UpdaterTempFolder)
                 End If
 
-                Log("Start downloading of " & My.Settings.UpdaterDownloadURL & " to " & AppDataPath)
+                Log("Start downloading of " & My.Settings.UpdaterDownloadURL & " to " & UpdaterTempFolder)
                 Try
                     Dim webClient As New System.Net.WebClient
-                    webClient.DownloadFile(New Uri(My.Settings.UpdaterDownloadURL), AppDataPath & "\Updater.zip")
+                    webClient.DownloadFile(New Uri(My.Settings.UpdaterDownloadURL), UpdaterTempFolder & "\Updater.zip")
 
-                    If (Form1.GetMd5FromFile(AppDataPath & "\Updater.zip") <> UpdaterMD5New) Then
+                    If (Form1.GetMd5FromFile(UpdaterTempFolder & "\Updater.zip") <> UpdaterMD5New) Then
                         Throw New ApplicationException("MD5 different from expected")
                     End If
 
-                    Log("Unzip " & AppDataPath & "\Updater.zip")
+                    Log("Unzip " & UpdaterTempFolder & "\Updater.zip")
                     Dim FastZip As New ICSharpCode.SharpZipLib.Zip.FastZip
                     ' Zip default codepage 850. Our default codepage has to be 850 too!
                     ICSharpCode.SharpZipLib.Zip.ZipConstants.DefaultCodePage = 850
-                    FastZip.ExtractZip(AppDataPath & "\Updater.zip", WorkingPath, "")
+                    FastZip.ExtractZip(UpdaterTempFolder & "\Updater.zip", WorkingPath, "")
                 Catch ex As Exception
                     Log("Error while downloading new version of Updater!")
                     Log(ex.Message)
@@ -291,8 +291,8 @@ Public Class Form1
                     Environment.Exit(1)
                 End Try
 
-                If System.IO.Directory.Exists(AppDataPath) Then
-                    System.IO.Directory.Delete(AppDataPath, True)
+                If System.IO.Directory.Exists(UpdaterTempFolder) Then
+                    System.IO.Directory.Delete(UpdaterTempFolder, True)
                 End If
 
             End If
@@ -377,9 +377,9 @@ Public Class Form1
                 ci.Load(ConstructionInfoFile)
 
                 'Check Filenames
-                Dim ConstructionFileListNames As New ArrayList
-                Dim FileListNames As New ArrayList
-                Dim ConstrutionFileList As XmlNodeList = ci.SelectNodes("//ConstructionFileList/ConstructionFile")
+                Dim FolderStlNames As New ArrayList
+                Dim ConstructionInfoStlNames As New ArrayList
+                Dim ConstructionFileList As XmlNodeList = ci.SelectNodes("//ConstructionFileList/ConstructionFile")
 
                 Dim DeleteObjects As New ArrayList
 
@@ -387,12 +387,12 @@ Public Class Form1
                 For Each f As String In Directory.GetFiles(FolderToZip).Where(Function(n) n.EndsWith(".stl", StringComparison.OrdinalIgnoreCase))
                     'Exceptions: 1. Licence_modelbase.stl 2. Licence_#ID_modelbase.stl
                     If Not (Path.GetFileName(f).Contains("modelbase")) Then
-                        ConstructionFileListNames.Add(Path.GetFileName(f))
+                        FolderStlNames.Add(Path.GetFileName(f))
                     End If
                 Next
 
                 'Extra check ends with *.STL
-                For Each Filename In ConstructionFileListNames
+                For Each Filename In FolderStlNames
                     If (Filename.EndsWith("STL")) Then
                         'Ask user if all lowercase changes should be done, also in constructioninfo
                         Dim ConstructionInfoManipulateAnswer As MsgBoxResult = MsgBox("There is a mismatch in the uploaded .stl filenames and the info in the meta-data." &
@@ -416,13 +416,13 @@ Public Class Form1
 
                 For Each itemToDelete In DeleteObjects
                     'Delete DOUBLE items which have "stl" and "STL"
-                    ConstructionFileListNames.Remove(itemToDelete) 'Delete object
+                    FolderStlNames.Remove(itemToDelete) 'Delete object
                     'Add replaced lowercase stl objects
-                    ConstructionFileListNames.Add(itemToDelete.Replace(".STL", ".stl"))
+                    FolderStlNames.Add(itemToDelete.Replace(".STL", ".stl"))
                 Next
 
-                For Each ConstrutionFile As XmlNode In ConstrutionFileList
-                    Dim CheckSingleFileName As String = ConstrutionFile.SelectSingleNode("Filename").InnerText
+                For Each ConstructionFile As XmlNode In ConstructionFileList
+                    Dim CheckSingleFileName As String = ConstructionFile.SelectSingleNode("Filename").InnerText
                     'Extra check ends with *.STL
                     If (CheckSingleFileName.EndsWith("STL")) Then
                         'Ask user if all lowercase changes should be done, also in constructioninfo
@@ -435,20 +435,20 @@ Public Class Form1
                          Environment.NewLine & CheckSingleFileName.Replace(".STL", ".stl"), MsgBoxStyle.YesNo)
 
                         If (ConstructionInfoManipulateAnswer = MsgBoxResult.Yes) Then
-                            ConstrutionFile.SelectSingleNode("Filename").InnerText = CheckSingleFileName.Replace(".STL", ".stl")
+                            ConstructionFile.SelectSingleNode("Filename").InnerText = CheckSingleFileName.Replace(".STL", ".stl")
                             ci.Save(ConstructionInfoFile)
                             Dim logMessageConstructionInfoFilename = "ConstructionInfo has been manipulated! " & CheckSingleFileName & " has been changed to " & CheckSingleFileName.Replace(".STL", ".stl")
                             Log(logMessageConstructionInfoFilename)
                         End If
                     End If
 
-                    FileListNames.Add(ConstrutionFile.SelectSingleNode("Filename").InnerText)
+                    ConstructionInfoStlNames.Add(ConstructionFile.SelectSingleNode("Filename").InnerText)
                 Next
 
-                For Each FileInstead In FileListNames
+                For Each ConstructionInfoStlName In ConstructionInfoStlNames
                     'compare files in filelist with constructioninfo filelist
-                    If (Not ConstructionFileListNames.Contains(FileInstead)) Then
-                        ErrorList.Add("The stl-file '" & FileInstead & "' in the meta-data (.constructionInfo file) does not exist in the selected folder." & vbCrLf &
+                    If (Not FolderStlNames.Contains(ConstructionInfoStlName)) Then
+                        ErrorList.Add("The stl-file '" & ConstructionInfoStlName & "' in the meta-data (.constructionInfo file) does not exist in the selected folder." & vbCrLf &
                                            "                                           If there is a mismatch between the .stl-file name and the meta-data the order cannot be produced correctly. " & vbCrLf &
                                            "                                           Please refer to <a href='https://www.vendor.example/docs/Exocad_stl-FiIes_Troubleshooting_Manual.pdf' target='_blank'>this manual</a> on troubleshooting for Exocad stl files. " & vbCrLf &
                                            "                                           Please try again and contact Torvetec customer service if problem continues.")
@@ -473,39 +473,39 @@ Public Class Form1
                         End If
                     End If
 
-                    Dim ns2 As XmlNodeList = ci.SelectNodes("//ConstructionFileList/ConstructionFile[ToothNumbers/int = " & number & "]")
+                    Dim ToothConstructionFiles As XmlNodeList = ci.SelectNodes("//ConstructionFileList/ConstructionFile[ToothNumbers/int = " & number & "]")
                     Dim cnt As Integer = 0
-                    Dim KronunterbauMaterial As String = ""
-                    For Each n2 In ns2
+                    Dim MaterialError As String = ""
+                    For Each ToothConstructionFile In ToothConstructionFiles
 
                         cnt = cnt + 1
-                        material = n2("Material").InnerText
+                        material = ToothConstructionFile("Material").InnerText
                         If Not My.Settings.ValidMaterial.Contains(material) Then
-                            KronunterbauMaterial = "Tooth " & number & ": Material """ & material & """ is not a valid Torvetec material."
+                            MaterialError = "Tooth " & number & ": Material """ & material & """ is not a valid Torvetec material."
                         End If
 
                         If (ConstructionInfoLibrary <> "") Then
                             Dim NodeList As XmlNodeList = My.Settings.MaterialImplantKitRelation.SelectNodes("//entry")
                             For Each Node As XmlNode In NodeList
-                                Dim OrderMast As XmlNode = Node.SelectSingleNode("Material")
-                                Dim checkothersystems As Object
-                                If (OrderMast.InnerText = material) Then
-                                    checkothersystems = False
+                                Dim EntryMaterial As XmlNode = Node.SelectSingleNode("Material")
+                                Dim ImplantKitFound As Boolean
+                                If (EntryMaterial.InnerText = material) Then
+                                    ImplantKitFound = False
                                     Dim ImplantKits As XmlNode = Node.SelectSingleNode("ImplantKits")
                                     For Each ImplantKit As XmlNode In ImplantKits
                                         If (ConstructionInfoLibrary.Contains(ImplantKit.InnerText)) Then
-                                            checkothersystems = True
+                                            ImplantKitFound = True
                                         End If
                                     Next
-                                    If Not (checkothersystems) Then
+                                    If Not (ImplantKitFound) Then
                                         ConstructionInfoError = "Tooth " & number & ": Implant library """ & ImplantLibrary & """ does not match material """ & material & """ selected in ordermask."
                                     Else
                                         'Aboment check other systems like CoCr
-                                        If (OrderMast.InnerText <> "TAN (Abutment)") And (ConstructionInfoLibrary.Contains("STMNTi-SC")) Then
+                                        If (EntryMaterial.InnerText <> "TAN (Abutment)") And (ConstructionInfoLibrary.Contains("STMNTi-SC")) Then
                                             ConstructionInfoError = "Tooth " & number & ": Implant library """ & ImplantLibrary & """ is only allowed in combination with material ""TAN (Abutment)"""
-                                        ElseIf (OrderMast.InnerText <> "TAN (Abutment)") And (OrderMast.InnerText <> "CoCr (Abutment)") And ((ConstructionInfoLibrary.Contains("STMNTi-RB-BLX")) Or (ConstructionInfoLibrary.Contains("STMNTi-WB-BLX")) Or (ConstructionInfoLibrary.Contains("STMNTi-NT-TLX")) Or (ConstructionInfoLibrary.Contains("STMNTi-RT-TLX")) Or (ConstructionInfoLibrary.Contains("STMNTi-WT-TLX"))) Then
+                                        ElseIf (EntryMaterial.InnerText <> "TAN (Abutment)") And (EntryMaterial.InnerText <> "CoCr (Abutment)") And ((ConstructionInfoLibrary.Contains("STMNTi-RB-BLX")) Or (ConstructionInfoLibrary.Contains("STMNTi-WB-BLX")) Or (ConstructionInfoLibrary.Contains("STMNTi-NT-TLX")) Or (ConstructionInfoLibrary.Contains("STMNTi-RT-TLX")) Or (ConstructionInfoLibrary.Contains("STMNTi-WT-TLX"))) Then
                                             ConstructionInfoError = "Tooth " & number & ": Implant library """ & ImplantLibrary & """ is only allowed in combination with material ""TAN (Abutment)"" or ""CoCr (Abutment)"""
-                                        ElseIf (OrderMast.InnerText <> "Medentika Ti (Abutment)") And (ConstructionInfoLibrary.Contains("MD_Ti_Y_9000-M440")) Then
+                                        ElseIf (EntryMaterial.InnerText <> "Medentika Ti (Abutment)") And (ConstructionInfoLibrary.Contains("MD_Ti_Y_9000-M440")) Then
                                             ConstructionInfoError = "Tooth " & number & ": Implant library """ & ImplantLibrary & """ is only allowed in combination with material ""Medentika Ti (Abutment)"""
                                         End If
                                     End If
@@ -517,8 +517,8 @@ Public Class Form1
                         ' Exocad specialty for serail production materials
                         If (material = "coron (SRBB)" Or material = "CoCr (SRBB)" Or material = "Titanium (SRBB)") Then
                             MaybeSRBB = True
-                            Dim citatio = tooth.SelectNodes("ParametersUsed/Parameter[Type = 'MergePartsSuitableForPrinting']")
-                            For Each o As Object In citatio
+                            Dim MergePartsParameters = tooth.SelectNodes("ParametersUsed/Parameter[Type = 'MergePartsSuitableForPrinting']")
+                            For Each o As Object In MergePartsParameters
                                 If (o("Value").InnerText = "0") Then
                                     OptimizedFreeFormsAndPrintingSet = True
                                 End If
@@ -531,9 +531,9 @@ Public Class Form1
                     ElseIf (ConstructionInfoError <> "") Then
                         ErrorList.Add(ConstructionInfoError)
                         ConstructionInfoError = ""
-                    ElseIf (KronunterbauMaterial <> "") Then
-                        ErrorList.Add(KronunterbauMaterial)
-                        KronunterbauMaterial = ""
+                    ElseIf (MaterialError <> "") Then
+                        ErrorList.Add(MaterialError)
+                        MaterialError = ""
                     End If
 
                 Next
@@ -600,12 +600,12 @@ Public Class Form1
 
             Dim File As String
             Dim buffer As Byte() = New Byte(4096) {}
-            Dim streamReader As FileStream
-            Dim i As Integer = Files.Count
+            Dim InputStream As FileStream
+            Dim FileCount As Integer = Files.Count
             Dim percent As Integer = 0
             Dim progress As Integer = 0
             For Each File In Files
-                streamReader = System.IO.File.OpenRead(File)
+                InputStream = System.IO.File.OpenRead(File)
                 Try
                     If (Path.GetFileName(File) = "MasterData.xml") Then
                         File = "stmn-upload-info.xml"
@@ -616,15 +616,15 @@ Public Class Form1
                     File = ZipEntry.CleanName(File)
                     Dim entry As ZipEntry = New ZipEntry(File)
                     entry.DateTime = DateTime.Now
-                    entry.Size = streamReader.Length
+                    entry.Size = InputStream.Length
                     OutputStream.PutNextEntry(entry)
-                    StreamUtils.Copy(streamReader, OutputStream, buffer)
+                    StreamUtils.Copy(InputStream, OutputStream, buffer)
 
                     progress = progress + 1
-                    percent = progress * 10 / i
+                    percent = progress * 10 / FileCount
                     BackgroundWorker1.ReportProgress(percent)
                 Finally
-                    streamReader.Close()
+                    InputStream.Close()
                 End Try
                 If (BackgroundWorker1.CancellationPending) Then
                     BackgroundWorker1.ReportProgress(-1, "Canceled")
@@ -772,7 +772,7 @@ Public Class Form1
     End Sub
     ' End of Upload Operation
 
-    'Delete existing strauamnn temp folders
+    'Delete existing Torvetec temp folders
     Public Sub DeleteTorvetecTempFolders()
         Dim arr As String() = System.IO.Directory.GetDirectories(System.IO.Path.GetTempPath(), "torvetec-*")
         For Each Folder As String In arr
@@ -785,7 +785,7 @@ Public Class Form1
             End If
         Next
     End Sub
-    'End of Delete existing strauamnn temp folders
+    'End of Delete existing Torvetec temp folders
 
     ' Check if URL is working/alive
     Private Function CheckURL(ByVal URL As String) As Boolean
@@ -825,7 +825,7 @@ Public Class Form1
 
     ' Get URL for uploading
     Private Function GetUploadURL() As String
-        Dim randamizer As New Random()
+        Dim randomizer As New Random()
         Dim List As New List(Of String)
         If (MasterDataValues("DeliveryCountryCode") = "CN") Then
             For Each Url As String In My.Settings.UploadURLsChina
@@ -836,7 +836,7 @@ Public Class Form1
                 List.Add(Url)
             Next
         End If
-        Dim UploadURL As String = List(randamizer.Next(0, List.Count))
+        Dim UploadURL As String = List(randomizer.Next(0, List.Count))
 
         Try
             While Not CheckURL(UploadURL)
@@ -846,7 +846,7 @@ Public Class Form1
                     UploadURL = "https://upload.vendor.example/"
                     Exit While
                 End If
-                UploadURL = List(randamizer.Next(0, List.Count))
+                UploadURL = List(randomizer.Next(0, List.Count))
             End While
         Catch ex As Exception
             Log(ex.Message)
