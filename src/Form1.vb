@@ -318,7 +318,7 @@ Public Class Form1
         For Each FilterPart As String In MultipleFilters
             alFiles.AddRange(Directory.GetFiles(SourceFolder, "*" & FilterPart, searchOption))
         Next
-        Return CType(alFiles.ToArray(Type.GetType("System.String")), String())
+        Return CType(alFiles.ToArray(GetType(String)), String())
     End Function
     ' End of Getting files by Multiple filters
 
@@ -365,7 +365,6 @@ Public Class Form1
         Dim ConstructionInfoLibrary As String = ""
         Dim ConstructionInfoImplantor As String = ""
         Dim ImplantLibrary As String = ""
-        Dim ImplantLibraryFilter As New Collection
 
         Try
             Dim ConstructionInfoFiles() As String = Directory.GetFiles(FolderToZip, "*.constructionInfo")
@@ -406,8 +405,7 @@ Public Class Form1
                         If (ConstructionInfoManipulateAnswer = MsgBoxResult.Yes) Then
                             Rename(FolderToZip & "\" & Filename, FolderToZip & "\" & Filename.Replace(".STL", ".stl"))
                             ' Add log message
-                            Dim logMessageFilename = "File names in filesystem have been manipulated! " & Filename & " has been changed to " & Filename.Replace(".STL", ".stl")
-                            Log(logMessageFilename)
+                            Log("File names in filesystem have been manipulated! " & Filename & " has been changed to " & Filename.Replace(".STL", ".stl"))
                             'Add to deletelist
                             DeleteObjects.Add(Filename)
                         End If
@@ -437,8 +435,7 @@ Public Class Form1
                         If (ConstructionInfoManipulateAnswer = MsgBoxResult.Yes) Then
                             ConstructionFile.SelectSingleNode("Filename").InnerText = CheckSingleFileName.Replace(".STL", ".stl")
                             ci.Save(ConstructionInfoFile)
-                            Dim logMessageConstructionInfoFilename = "ConstructionInfo has been manipulated! " & CheckSingleFileName & " has been changed to " & CheckSingleFileName.Replace(".STL", ".stl")
-                            Log(logMessageConstructionInfoFilename)
+                            Log("ConstructionInfo has been manipulated! " & CheckSingleFileName & " has been changed to " & CheckSingleFileName.Replace(".STL", ".stl"))
                         End If
                     End If
 
@@ -709,7 +706,6 @@ Public Class Form1
         Dim start_bytes() As Byte = System.Text.Encoding.UTF8.GetBytes(sb.ToString)
         Dim end_bytes() As Byte = System.Text.Encoding.ASCII.GetBytes(vbCrLf & "--" & boundary & "--" & vbCrLf)
 
-        Dim ErrorMessage As String = ""
         Try
 
             Dim ServerUrl As String = GetUploadURL()
@@ -754,7 +750,7 @@ Public Class Form1
             Dim response As System.Net.HttpWebResponse = DirectCast(request.GetResponse(), System.Net.HttpWebResponse)
             Dim response_stream As System.IO.Stream = response.GetResponseStream()
             Dim buf() As Byte = New Byte(80000) {}
-            Dim anzahlgelesenerBytes As Integer = response_stream.Read(buf, 0, 80000)
+            response_stream.Read(buf, 0, 80000)
             response.Close()
             BackgroundWorker1.ReportProgress(ProgressBar1.Maximum)
 
@@ -790,8 +786,7 @@ Public Class Form1
     ' Check if URL is working/alive
     Private Function CheckURL(ByVal URL As String) As Boolean
         Dim responseStatusCode As Integer = 0
-        Dim lid As Object = MasterDataValues("GeneralSystemLicenseNumber")
-        URL &= "?action=test&systemid=" & lid
+        URL &= "?action=test&systemid=" & MasterDataValues("GeneralSystemLicenseNumber")
 
         Try
             Log("Checking URL " & URL)
@@ -800,7 +795,7 @@ Public Class Form1
             Dim httpResp As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
             responseStatusCode = CInt(httpResp.StatusCode)
             httpResp.Close()
-            If (responseStatusCode = CInt(200)) Then
+            If (responseStatusCode = HttpStatusCode.OK) Then
                 Log("URL " & URL & " valid")
                 Return True
             Else
@@ -816,10 +811,7 @@ Public Class Form1
 
     ' Get zip file name
     Private Function GetZipFileName(ByVal OrderFolderName As String) As String
-        Dim ZipFile As String = ""
-        Dim lid As Object = MasterDataValues("GeneralSystemLicenseNumber")
-        ZipFile = Format(DateTime.UtcNow, "yyyyMMdd-HHmmss") & "-" & lid & "-" & GetMd5FromString(OrderFolderName) & ".zip"
-        Return ZipFile
+        Return Format(DateTime.UtcNow, "yyyyMMdd-HHmmss") & "-" & MasterDataValues("GeneralSystemLicenseNumber") & "-" & GetMd5FromString(OrderFolderName) & ".zip"
     End Function
     ' End of Get zip file name
 
@@ -857,8 +849,7 @@ Public Class Form1
 
     ' Master data button
     Private Sub ButtonMasterData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonMasterData.Click
-        Dim t As Object = MasterData.ReadXML()
-        MasterData.CheckMasterData(t)
+        MasterData.CheckMasterData(MasterData.ReadXML())
         MasterData.ShowDialog()
     End Sub
     ' End of MasterData Button
@@ -969,8 +960,7 @@ Public Class Form1
                 System.IO.Directory.Delete(TempFolder, True)
             End If
         Else
-            Dim LogMessage = "No folder to upload selected!"
-            Log(LogMessage)
+            Log("No folder to upload selected!")
             MsgBox("Please select the folder containing the project you want to send to Torvetec first.", MsgBoxStyle.Critical)
         End If
 
@@ -984,21 +974,18 @@ Public Class Form1
         ZipConstants.DefaultCodePage = 850
 
         BackgroundWorker1.ReportProgress(-1, "Compressing order...")
-        Dim LogMessage = "Compressing order..."
-        Log(LogMessage)
+        Log("Compressing order...")
         CompressFolder(FolderToZip, ZipFileString)
         If BackgroundWorker1.CancellationPending Then
             Return
         End If
         BackgroundWorker1.ReportProgress(-1, "Compression finished")
         ' Add log message
-        LogMessage = "Compression finished"
-        Log(LogMessage)
+        Log("Compression finished")
 
         BackgroundWorker1.ReportProgress(-1, "Uploading order...")
         ' Add log message
-        LogMessage = "Uploading order..."
-        Log(LogMessage)
+        Log("Uploading order...")
         UploadFile(ZipFileString)
     End Sub
     ' End of Background worker (running in the background)
@@ -1035,8 +1022,7 @@ Public Class Form1
             AddListBoxStatusItem("Upload finished")
             MsgBox("Upload to Torvetec successful.", MsgBoxStyle.Information)
             ' Add log message
-            Dim LogMessage = "Upload successful"
-            Log(LogMessage)
+            Log("Upload successful")
 
             FolderToZip = ""
             ProgressBar1.Value = ProgressBar1.Minimum
