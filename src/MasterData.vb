@@ -35,11 +35,10 @@ Public Class MasterData
 
             Dim xmlDoc As New XmlDocument
             xmlDoc.Load(XMLFile)
-            Dim xmlRoot As XmlNode = xmlDoc.DocumentElement
 
-            Dim xmlUserInfos As XmlNodeList = xmlDoc.GetElementsByTagName("UserInfo")
+            Dim xmlSections As XmlNodeList = xmlDoc.GetElementsByTagName("UserInfo")
 
-            For Each xmlUserInfo As XmlNode In xmlUserInfos
+            For Each xmlUserInfo As XmlNode In xmlSections
                 For Each xmlChild In xmlUserInfo.ChildNodes
                     ' Each child element name must match a control suffix, as in "InputGeneral"
                     ' plus the element name. Element names must also be unique, because
@@ -49,9 +48,9 @@ Public Class MasterData
                 Next
             Next
 
-            xmlUserInfos = xmlDoc.GetElementsByTagName("Delivery")
+            xmlSections = xmlDoc.GetElementsByTagName("Delivery")
 
-            For Each xmlDelivery As XmlNode In xmlUserInfos
+            For Each xmlDelivery As XmlNode In xmlSections
                 For Each xmlChild In xmlDelivery.ChildNodes
                     Me.Controls("InputDelivery" & xmlChild.Name).Text = xmlChild.InnerText
                     SavedMasterData.Add("Delivery" & xmlChild.Name, xmlChild.InnerText)
@@ -69,10 +68,10 @@ Public Class MasterData
                 End If
             Next
 
-            xmlUserInfos = xmlDoc.GetElementsByTagName("Settings")
+            xmlSections = xmlDoc.GetElementsByTagName("Settings")
 
-            For Each xmlUserInfo As XmlNode In xmlUserInfos
-                For Each xmlChild In xmlUserInfo.ChildNodes
+            For Each xmlSettings As XmlNode In xmlSections
+                For Each xmlChild In xmlSettings.ChildNodes
                     SavedMasterData.Add("Settings" & xmlChild.Name, xmlChild.InnerText)
                 Next
             Next
@@ -119,9 +118,9 @@ Public Class MasterData
             MasterData.Add("DeliveryCountryCode", Strings.Right(InputDeliveryCountryCode.Text, 2))
 
             ' All errors are collected, but only the first one is shown to the user.
-            Dim errorcount As ArrayList = CheckMasterData(MasterData)
-            If errorcount.Count > 0 Then
-                MsgBox(errorcount(0), MsgBoxStyle.Critical)
+            Dim MasterDataErrors As ArrayList = CheckMasterData(MasterData)
+            If MasterDataErrors.Count > 0 Then
+                MsgBox(MasterDataErrors(0), MsgBoxStyle.Critical)
             Else
 
 
@@ -219,7 +218,7 @@ Public Class MasterData
         Dim xmlSetting As XmlNode = xmlDoc.DocumentElement.SelectSingleNode("/Order/Settings/OrderDirectoryParent")
 
         If Not IsNothing(xmlSetting) Then
-            xmlDoc.DocumentElement.SelectSingleNode("/Order/Settings/OrderDirectoryParent").InnerText = Directory
+            xmlSetting.InnerText = Directory
         End If
 
         xmlDoc.Save(XMLFile)
@@ -230,16 +229,15 @@ Public Class MasterData
 
         'Add * to all mandatory fields
 
-        Dim conf = My.Settings.MandatoryMasterData
         Dim Entry
 
-        For Each Entry In conf
+        For Each Entry In My.Settings.MandatoryMasterData
 
-            Dim tmpObject
+            Dim MandatoryLabel
 
             ' Each setting entry must name an existing label as "Label" plus the entry.
-            tmpObject = Me.Controls("Label" & Entry)
-            tmpObject.Text = tmpObject.Text & " *"
+            MandatoryLabel = Me.Controls("Label" & Entry)
+            MandatoryLabel.Text = MandatoryLabel.Text & " *"
 
         Next
 
@@ -248,10 +246,9 @@ Public Class MasterData
     Private Sub FillCountryCombo()
 
         ' The items are shown sorted, and their last two characters serve as the country code.
-        Dim conf = My.Settings.CountryCodes
         Dim Entry
 
-        For Each Entry In conf
+        For Each Entry In My.Settings.CountryCodes
             InputGeneralUserCountryCode.Items.Add(Entry)
             InputDeliveryCountryCode.Items.Add(Entry)
         Next
